@@ -37,10 +37,9 @@ Module servidor
                     If credit >= preu Then
                         credits(q("id_usuari")) = credit - preu
                         resposta = (credit - preu).ToString(CultureInfo.InvariantCulture) + ";" + Now.AddMinutes(minuts).ToString("HH:mm")
-                        Console.WriteLine("reactivar usuari " + q("id_usuari") + " sessio " + q("id_sessio") + ": renovada, " + resposta)
-                    Else
-                        Console.WriteLine("reactivar usuari " + q("id_usuari") + " sessio " + q("id_sessio") + ": credit insuficient (" + credit.ToString(CultureInfo.InvariantCulture) + ")")
                     End If
+                    Console.WriteLine("reactivar usuari " + q("id_usuari") + " sessio " + q("id_sessio") + ": " +
+                                      If(resposta = "KO", "credit insuficient (" + credit.ToString(CultureInfo.InvariantCulture) + ")", "renovada, " + resposta))
             End Select
 
             Dim dades As Byte() = Text.Encoding.UTF8.GetBytes(resposta)
