@@ -267,7 +267,7 @@ Public Class cConfig
             Me.mode = 0
             Me.mac = ""
             Me.offline = "0"
-            Me.automatic = 0
+            Me.automatic = 1
             Me.num_terminal = "0"
 
             Me.ample = "1280"
@@ -278,6 +278,8 @@ Public Class cConfig
             Me.offline = "0"
             Me.loginant = "0"
             Me.crear_plantilla = False
+            Me.hora_apagada_1 = "23:59"
+            Me.hora_apagada_2 = "23:59"
             Me.opac_norvofen = False
             Me.opac = False
             Me.color1 = ""
@@ -285,11 +287,12 @@ Public Class cConfig
             Me.loginAutoEnabled = False
             Me.loginAutoInterval = 10
             Me.loginAutoElapsed = 0
-            Me.retornOpac = 0
+            Me.retornOpac = 3
             Me.tipus_bloqueig_opac = 0
             Me.dni = False
 
             Me.sha_proxy = ""
+            Me.pagina_inici = ""
             Me.ocultar_credit = False
         End If
 
@@ -512,6 +515,7 @@ Public Class cConfig
         Me.moneder.pLoginLeft = CInt(regKey.GetValue("pLoginLeft"))
         Me.moneder.pLoginWidth = CInt(regKey.GetValue("pLoginWidth"))
         Me.moneder.pLoginHeight = CInt(regKey.GetValue("pLoginHeight"))
+        regKey.Close()
     End Sub
     ''' <summary>
     ''' Integers are written as REG_SZ strings, and carregar_registre_moneder reads them back with

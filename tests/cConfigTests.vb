@@ -14,6 +14,8 @@ Public Class cConfigTests
         Assert.Equal("es.pool.ntp.org", c.recuperar_clau_registre_px("sntp_server"))
         Assert.Equal("0", c.terminal)
         Assert.Equal(0L, c.usuari.id)
+        c.guardar_registre()
+        Assert.Equal("23:59", c.recuperar_clau_registre_px("hora_apagada_1"))
     End Sub
 
     <Fact>
