@@ -612,14 +612,14 @@ Public Class cConfig
     ''' Throws InvalidOperationException if no service with this name is installed.
     ''' </summary>
     Public Function estat_servei(ByVal nomServei As String) As System.ServiceProcess.ServiceControllerStatus
-        Dim niu As System.ServiceProcess.ServiceControllerStatus
-        Dim scNiu As System.ServiceProcess.ServiceController
+        Dim resultat As System.ServiceProcess.ServiceControllerStatus
+        Dim scServei As System.ServiceProcess.ServiceController
 
-        scNiu = New System.ServiceProcess.ServiceController(nomServei)
-        niu = scNiu.Status
-        scNiu.Close()
+        scServei = New System.ServiceProcess.ServiceController(nomServei)
+        resultat = scServei.Status
+        scServei.Close()
 
-        Return niu
+        Return resultat
     End Function
 
     ''' <summary>
@@ -627,21 +627,21 @@ Public Class cConfig
     ''' Stopped, so a service that is paused or pending is left as it is.
     ''' </summary>
     Public Sub op_servei(ByVal nomServei As String, ByVal bActivar As Boolean)
-        Dim scNiu As System.ServiceProcess.ServiceController
+        Dim scServei As System.ServiceProcess.ServiceController
 
         If Not (Trim(nomServei) = "") Then
-            scNiu = New System.ServiceProcess.ServiceController(nomServei)
+            scServei = New System.ServiceProcess.ServiceController(nomServei)
 
             If bActivar Then
-                If scNiu.Status = System.ServiceProcess.ServiceControllerStatus.Stopped Then
-                    scNiu.Start()
+                If scServei.Status = System.ServiceProcess.ServiceControllerStatus.Stopped Then
+                    scServei.Start()
                 End If
             Else
-                If Not (scNiu.Status = System.ServiceProcess.ServiceControllerStatus.Stopped) And scNiu.CanStop Then
-                    scNiu.Stop()
+                If Not (scServei.Status = System.ServiceProcess.ServiceControllerStatus.Stopped) And scServei.CanStop Then
+                    scServei.Stop()
                 End If
             End If
-            scNiu.Close()
+            scServei.Close()
         End If
     End Sub
 
@@ -650,7 +650,7 @@ Public Class cConfig
     ''' UTF-8 detection. Bad Base64 or non-GZip data returns "".
     ''' </summary>
     Public Function descomprimir_string(ByVal dadesZip As String) As String
-        Dim niu As String = ""
+        Dim resultat As String = ""
 
         If dadesZip <> "" Then
             Try
@@ -661,71 +661,71 @@ Public Class cConfig
                 Using memDesComprimit As MemoryStream = New MemoryStream(decDataByte)
                     Using descomprimir As System.IO.Compression.GZipStream = New System.IO.Compression.GZipStream(memDesComprimit, System.IO.Compression.CompressionMode.Decompress)
                         Using objReader As StreamReader = New StreamReader(descomprimir)
-                            niu = objReader.ReadToEnd()
+                            resultat = objReader.ReadToEnd()
                         End Using
                     End Using
                 End Using
 
             Catch ex As Exception
-                niu = ""
+                resultat = ""
 
             End Try
         End If
-        Return niu
+        Return resultat
     End Function
 
     Public Function versio_windows() As Integer
-        Dim niu As Integer
+        Dim resultat As Integer
 
         ' Windows 11 is tested before Windows 10. Any OS name that matches none of these returns
         ' 0.
         If (My.Computer.Info.OSFullName.ToLower.Contains("windows 11")) Then
-            niu = 11
+            resultat = 11
         ElseIf (My.Computer.Info.OSFullName.ToLower.Contains("windows 10")) Then
-            niu = 10
+            resultat = 10
         ElseIf (My.Computer.Info.OSFullName.ToLower.Contains("windows 8")) Or (My.Computer.Info.OSFullName.ToLower.Contains("windows 8.1")) Or (My.Computer.Info.OSFullName.ToLower.Contains("windows 8.2")) Then
-            niu = 8
+            resultat = 8
         ElseIf (My.Computer.Info.OSFullName.ToLower.Contains("windows 7")) Then
-            niu = 7
+            resultat = 7
         Else
-            niu = 0
+            resultat = 0
         End If
 
-        Return niu
+        Return resultat
     End Function
 
     Public Function versio_so_edicio() As Byte
         'Obtenir l'edició del Windows
-        Dim niu As Byte
+        Dim resultat As Byte
 
         ' Any OS name containing "pro" anywhere gives 1; every other name gives 2.
         If (My.Computer.Info.OSFullName.ToLower.Contains("pro")) Then
-            niu = 1
+            resultat = 1
         Else
-            niu = 2
+            resultat = 2
         End If
-        versio_so_edicio = niu
+        versio_so_edicio = resultat
     End Function
 
     Public Function versio_so() As Byte
         'Obtenir versió del Windows
-        Dim niu As Byte
+        Dim resultat As Byte
 
         Dim vMajor As Integer = Environment.OSVersion.Version.Major
         Dim vMenor As Integer = Environment.OSVersion.Version.Minor
         '5 = XP
         '6=Win7
-        niu = 0
+        resultat = 0
         ' 6.1 gives 7 and 6.2 or 6.3 give 8. Every other version, including 5.x, returns 0.
         If (vMajor = 6) Then
             If (vMenor = 1) Then
-                niu = 7
+                resultat = 7
             ElseIf (vMenor = 2) Or (vMenor = 3) Then
-                niu = 8
+                resultat = 8
             End If
         End If
 
-        Return niu
+        Return resultat
     End Function
 
 
@@ -736,13 +736,13 @@ Public Class cConfig
     Public Function nomUsuariActiu() As String
         Dim uName As String = My.User.Name
         Dim nomUsuari As String
-        Dim niu As String
+        Dim resultat As String
         Dim pos As Integer = uName.LastIndexOf("\")
         nomUsuari = uName.Substring(pos + 1)
 
-        niu = LCase(nomUsuari)
+        resultat = LCase(nomUsuari)
 
-        nomUsuariActiu = niu
-        Return niu
+        nomUsuariActiu = resultat
+        Return resultat
     End Function
 End Class
