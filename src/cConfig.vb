@@ -275,7 +275,6 @@ Public Class cConfig
             Me.imprimir_a3 = 0
             Me.nom_maqueta = ""
 
-            Me.offline = "0"
             Me.loginant = "0"
             Me.crear_plantilla = False
             Me.hora_apagada_1 = "23:59"
@@ -742,7 +741,6 @@ Public Class cConfig
 
         resultat = LCase(nomUsuari)
 
-        nomUsuariActiu = resultat
         Return resultat
     End Function
 End Class
